@@ -49,4 +49,42 @@ Public Class Form1Tests
         Assert.Empty(Captions)
         Assert.False(form.Controls("BtnConnect").Enabled)
     End Sub
+
+    <Fact>
+    Public Sub CreateDataBaseRunsTheScripts()
+        Dim form As Form1 = Click("BtnCreateDB", "TxtDBName", "Pasta")
+        Assert.Equal({"Successful"}, Captions)
+        Assert.False(form.Controls("BtnCreateDB").Enabled)
+        Assert.Equal("1", Form1.ExecuteScalar("select Count(*) from sys.databases where name ='Pasta'", Catalog("master")))
+        For Each name As String In {"Foods", "Orders", "OrderTotal", "OrderDetails", "AddOrder"}
+            Assert.Equal("1", Form1.ExecuteScalar("select Count(*) from sys.objects where name ='" & name & "'", Catalog("Pasta")))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub CreateDataBaseLeavesAnExistingOneAlone()
+        Assert.True(Form1.ExecuteSqlStr("CREATE DATABASE [Pasta]", Catalog("master")))
+        Click("BtnCreateDB", "TxtDBName", "Pasta")
+        Assert.Equal({"هشدار", "Successful"}, Captions)
+        Assert.Equal("0", Form1.ExecuteScalar("select Count(*) from sys.objects where name ='Foods'", Catalog("Pasta")))
+    End Sub
+
+    ' Reaches Form1's protected script runner.
+    Private Class ScriptRunner
+        Inherits Form1
+        Public Sub Run(ByVal Script As String, ByVal Connection As String)
+            RunSplitedSql(Script, "$"c, Connection)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub AFailingBatchShowsItsErrorAndTheRestStillRun()
+        WhileClosingBoxes(Sub()
+                              Assert.True(Form1.ExecuteSqlStr("CREATE TABLE Foods (FoodID int)", Catalog("master")))
+                              Assert.False(Form1.ExecuteSqlStr("CREATE TABLE Foods (FoodID int)", Catalog("master")))
+                              Call New ScriptRunner().Run("CREATE TABLE Foods (FoodID int)$CREATE TABLE Orders (OrderID int)", Catalog("master"))
+                          End Sub)
+        Assert.Equal(2, Captions.Count)
+        Assert.Equal("1", Form1.ExecuteScalar("select Count(*) from sys.objects where name ='Orders'", Catalog("master")))
+    End Sub
 End Class
