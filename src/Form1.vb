@@ -24,7 +24,7 @@ Public Class Form1
                              TxtUserID.Text.Trim, _
                              TxtPassword.Text.Trim, _
                              DBName, _
-                             IIf(CheckDB = True, 30, CInt(TxtConnectionTimeout.Text.Trim)))
+                             If(CheckDB = True, 30, CInt(TxtConnectionTimeout.Text.Trim)))
     End Function
 #End Region
 
