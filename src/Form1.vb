@@ -53,8 +53,9 @@ Public Class Form1
             Dim Assem As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly()
             ' Resource names are the assembly name, a dot, then the file name.
             Dim strm As Stream = Assem.GetManifestResourceStream(Assem.GetName.Name & "." & Name)
-            Dim str As New StreamReader(strm)
-            Return str.ReadToEnd
+            Using str As New StreamReader(strm)
+                Return str.ReadToEnd
+            End Using
         Catch ex As Exception
             MsgBox("In GetSQL: " & ex.Message)
             Throw ex
