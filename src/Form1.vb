@@ -61,7 +61,7 @@ Public Class Form1
             Throw ex
         End Try
     End Function
-    Protected Sub AddDBTable(ByVal strDBName As String)
+    Protected Function AddDBTable(ByVal strDBName As String) As Boolean
         Try
             ' Doubling quotes keeps the name one string literal, e.g. x'y becomes 'x''y'.
             Dim strCheck As String = String.Format("select Count(*) from sys.databases where name ='{0}'", Replace(strDBName, "'", "''"))
@@ -87,16 +87,20 @@ Public Class Form1
                     RunSplitedSql(GetSql("Views.txt"), "$"c, PastaConnectionString)
                     RunSplitedSql(GetSql("Sps.txt"), "$"c, PastaConnectionString)
                     ExecuteSqlStr("ALTER DATABASE " & strQuotedName & " SET RECOVERY SIMPLE WITH NO_WAIT", MasterConnectionString)
+                Else
+                    ' ExecuteSqlStr has shown why CREATE DATABASE failed.
+                    Return False
                 End If
             End If
-            ' Shown on every path that does not throw, including when the database already
-            ' existed.
+            ' Shown on every other path that does not throw, including when the database
+            ' already existed.
             MessageBox.Show("Create Database Finished.", "Successful", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Return True
         Catch ex As Exception
             MsgBox("In exception handler: " & ex.Message)
             Throw ex
         End Try
-    End Sub
+    End Function
     Protected Sub RunSplitedSql(ByVal Textfile As String, ByVal SpliterCharacter As Char, ByVal ConnectionString As String)
         ' Text after a trailing "$" is sent as its own batch; a "$" inside a statement would split
         ' it.
@@ -109,9 +113,8 @@ Public Class Form1
 #Region "Buttons"
 
     Private Sub BtnCreateDB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnCreateDB.Click
-        Me.AddDBTable(TxtDBName.Text.Trim)
-        ' Reached only when AddDBTable did not throw.
-        BtnCreateDB.Enabled = False
+        ' Left enabled when AddDBTable threw or could not create the database.
+        If Me.AddDBTable(TxtDBName.Text.Trim) Then BtnCreateDB.Enabled = False
     End Sub
 #End Region
 
